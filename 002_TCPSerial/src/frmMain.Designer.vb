@@ -1,0 +1,57 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtPortaRemota As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents txtWait As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents UltraTabPageControl3 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents chkAck As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents chkLocalHost As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents UltraTabPageControl4 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents txtSend As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents btnSend As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents chkBroadcast As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents lstMsg As System.Windows.Forms.ListBox
+    Friend WithEvents cboProtocolo As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents optVias As Infragistics.Win.UltraWinEditors.UltraOptionSet
+    Friend WithEvents btnClear As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents lstConexoes As System.Windows.Forms.ListBox
+    Friend WithEvents lstDesconectados As System.Windows.Forms.ListBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents txtTimeOutFalha As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents MaxMsg As Infragistics.Win.UltraWinEditors.UltraNumericEditor
+    Friend WithEvents upReceiver As Infragistics.Win.UltraWinEditors.UltraNumericEditor
+    Friend WithEvents upLineCard As Infragistics.Win.UltraWinEditors.UltraNumericEditor
+    Friend WithEvents lblConectados As System.Windows.Forms.Label
+    Friend WithEvents lblDesconectados As System.Windows.Forms.Label
+    Friend WithEvents lblQtdConectados As System.Windows.Forms.Label
+    Friend WithEvents lblQtdDesconectados As System.Windows.Forms.Label
+    Friend WithEvents lblMsgFalha As System.Windows.Forms.Label
+    Friend WithEvents btnMsgFalha As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents lblMsgOk As System.Windows.Forms.Label
+    Friend WithEvents btnMsgOk As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents chkMsgFalha As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents chkMsgOk As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents UltraTabPageControl5 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents btnFalhaComunicacao As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnRetornoComunicacao As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents txtID As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents ChkMsgRetLinha As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents ChkMsgFaltaLinha As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents BtnMsgRetorno As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents LblMsgRetorno As System.Windows.Forms.Label
+    Friend WithEvents BtnMsgFalta As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents LblMsgFalta As System.Windows.Forms.Label
+    Friend WithEvents btnRetornoLinha As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnFaltaLinha As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents chkAlive As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+End Class
