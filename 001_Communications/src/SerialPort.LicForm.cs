@@ -24,9 +24,24 @@ class SeparatorControl : UserControl
         base.Dispose( disposing );
     }
 
+    public SeparatorControl()
+    {
+        InitializeComponent();
+    }
+
     #region Component Designer generated code
 	
     private PictureBox pictureBox1;
+
+    private void InitializeComponent()
+    {
+        this.pictureBox1 = new PictureBox();
+        this.pictureBox1.Dock = DockStyle.Top;
+        this.pictureBox1.Height = 1;
+        this.Controls.Add(this.pictureBox1);
+        this.Paint += new PaintEventHandler(this.OnPaint);
+        this.Height = 4;
+    }
 
     #endregion
 

@@ -86,6 +86,11 @@ namespace Solrimex.Communications
 		/// </summary>
 		private System.ComponentModel.Container components = null;
 
+		protected Connection()
+		{
+			InitializeComponent();
+		}
+
 		private void InitializeComponent()
 		{
 			encoding = new ASCIIEncoding();
