@@ -229,6 +229,11 @@ namespace Infragistics.Win.UltraWinEditors
 	{
 		private object lastValidValue;
 
+		public UltraNumericEditor()
+		{
+			Value = 0;
+		}
+
 		public event ValidationErrorEventHandler ValidationError;
 
 		public int MinValue { get; set; }
