@@ -424,8 +424,8 @@ Partial Public Class frmMain
                         mServer.Send(txtSend.Text)
                     Else
                         ' Without broadcast the text goes only to the connection selected in
-                        ' lstConexoes, addressed by its Key.
-                        key = CType(lstConexoes.SelectedItem, strcItemCnx).Key
+                        ' lstConexoes, addressed by its Key, whichever kind of item the mode lists.
+                        key = lstConexoes.SelectedItem.Key
                         mServer.Send(txtSend.Text, key)
                     End If
             End Select

@@ -350,6 +350,8 @@ Module modMain
         With mThreadTxSerial
             .Abort()
         End With
+        ' An aborted thread cannot be started again: the next activation gets a new one.
+        mThreadTxSerial = New Thread(AddressOf tTXSerial)
     End Sub
 
 
@@ -1324,7 +1326,7 @@ Module modMain
 
                 tDir = " " & UCase(FormatDateTime(Now, DateFormat.LongDate)) & "  -  " & FormatDateTime(Now, DateFormat.LongTime)
 
-                vLogFile = IO.File.AppendText(mLogDir & "\LOG_" & mfrmMain.cboConfigs.Text & "-" & Format(Now, "dd-MMM-yyyy") & ".txt")
+                vLogFile = IO.File.AppendText(IO.Path.Combine(mLogDir, "LOG_" & mfrmMain.cboConfigs.Text & "-" & Format(Now, "dd-MMM-yyyy") & ".txt"))
 
                 vLogFile.WriteLine("------------------------------------------------------------------------")
                 vLogFile.WriteLine(" ARQUIVO LOG: NetAlarm Gateway ")
@@ -1349,7 +1351,7 @@ Module modMain
         Dim vLogFile As IO.StreamWriter
         mSemLiberaLog.WaitOne()
 
-        vLogFile = IO.File.AppendText(mLogDir & "\LOG_" & mfrmMain.cboConfigs.Text & "-" & Format(Now, "dd-MMM-yyyy") & ".txt")
+        vLogFile = IO.File.AppendText(IO.Path.Combine(mLogDir, "LOG_" & mfrmMain.cboConfigs.Text & "-" & Format(Now, "dd-MMM-yyyy") & ".txt"))
         Msg = Now.ToString("HH:mm:ss:fff") & " - " & Msg
         vLogFile.WriteLine(Msg)
         vLogFile.Close()

@@ -2,6 +2,7 @@
 ''' The jobs of the gateway's screen: its start, saved configurations, message formats and
 ''' field checks.
 ''' </summary>
+<TestFixture, Order(1)>
 Public Class ConfigurationTests
 
     <Test, Order(1)>
@@ -67,6 +68,7 @@ Public Class ConfigurationTests
                  f.ChkMsgFaltaLinha.Checked = True
                  f.ChkMsgRetLinha.Checked = True
              End Sub)
+        Dim saved = {mFormatoMensagemFalha, mFormatoMensagemRetorno, mFormatoMensagemFalta, mFormatoMensagemRetLinha}
         For i As Integer = 0 To 3
             Dim button = buttons(i)
             Dim fixedShown As Boolean
@@ -91,6 +93,10 @@ Public Class ConfigurationTests
             StringAssert.Contains("602", OnUi(Function() labels(i).Text))
         Next
         Gateway.OnDialog = Nothing
+        mFormatoMensagemFalha = saved(0)
+        mFormatoMensagemRetorno = saved(1)
+        mFormatoMensagemFalta = saved(2)
+        mFormatoMensagemRetLinha = saved(3)
     End Sub
 
     <Test>

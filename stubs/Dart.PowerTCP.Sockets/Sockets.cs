@@ -53,6 +53,8 @@ namespace Dart.PowerTCP.Sockets
 	/// <summary>
 	/// One TCP connection, made with Connect or accepted by a Server. With AutoReceive on, what
 	/// arrives is raised through EndReceive; a remote close arrives as a segment of 0 bytes.
+	/// Events go, in order, through the synchronization context of the thread that created the
+	/// connection or started its server (a form's thread), else straight from the socket's thread.
 	/// </summary>
 	public class Tcp : Component
 	{
@@ -62,6 +64,7 @@ namespace Dart.PowerTCP.Sockets
 		private Socket socket;
 		private IPEndPoint remoteEndPoint;
 		private bool autoReceive;
+		private readonly SynchronizationContext context;
 
 		public event SegmentEventHandler EndReceive;
 		public event SegmentEventHandler EndSend;
@@ -71,10 +74,12 @@ namespace Dart.PowerTCP.Sockets
 		public Tcp()
 		{
 			ConnectTimeout = 30000;
+			context = SynchronizationContext.Current;
 		}
 
-		internal Tcp(Socket accepted) : this()
+		internal Tcp(Socket accepted, SynchronizationContext serverContext) : this()
 		{
+			context = serverContext;
 			socket = accepted;
 			remoteEndPoint = (IPEndPoint)accepted.RemoteEndPoint;
 		}
@@ -156,9 +161,7 @@ namespace Dart.PowerTCP.Sockets
 					error = e;
 					OnTrace(e);
 				}
-				SegmentEventHandler handler = EndSend;
-				if (handler != null)
-					handler(this, new SegmentEventArgs(new Segment(buffer, buffer.Length), error));
+				Raise(() => EndSend, new SegmentEventArgs(new Segment(buffer, buffer.Length), error));
 			}, socket);
 		}
 
@@ -213,9 +216,7 @@ namespace Dart.PowerTCP.Sockets
 						return;
 					if (error != null)
 						OnTrace(error);
-					SegmentEventHandler handler = EndReceive;
-					if (handler != null)
-						handler(this, new SegmentEventArgs(new Segment(buffer, count), error));
+					Raise(() => EndReceive, new SegmentEventArgs(new Segment(buffer, count), error));
 				} while (count > 0);
 			});
 			receiver.IsBackground = true;
@@ -224,21 +225,53 @@ namespace Dart.PowerTCP.Sockets
 
 		private void OnConnectedChanged()
 		{
-			EventHandler handler = ConnectedChanged;
-			if (handler != null)
-				handler(this, EventArgs.Empty);
+			Post(context, delegate
+			{
+				EventHandler handler = ConnectedChanged;
+				if (handler != null)
+					handler(this, EventArgs.Empty);
+			});
 		}
 
 		private void OnTrace(Exception e)
 		{
-			SegmentEventHandler handler = Trace;
-			if (handler != null)
-				handler(this, new SegmentEventArgs(null, e));
+			Raise(() => Trace, new SegmentEventArgs(null, e));
+		}
+
+		private void Raise(Func<SegmentEventHandler> handlerOf, SegmentEventArgs e)
+		{
+			Post(context, delegate
+			{
+				SegmentEventHandler handler = handlerOf();
+				if (handler != null)
+					handler(this, e);
+			});
+		}
+
+		/// <summary>
+		/// Runs the action through the context, or at once without one. Once the context's thread
+		/// is gone, nothing is left to tell.
+		/// </summary>
+		internal static void Post(SynchronizationContext target, Action action)
+		{
+			if (target == null)
+			{
+				action();
+				return;
+			}
+			try
+			{
+				target.Post(delegate { action(); }, null);
+			}
+			catch (Exception)
+			{
+			}
 		}
 	}
 
 	/// <summary>
-	/// Accepts TCP connections on a port and raises Connection for each one.
+	/// Accepts TCP connections on a port and raises Connection for each one, through the
+	/// synchronization context of the thread that called Listen.
 	/// </summary>
 	public class Server : Component
 	{
@@ -283,6 +316,7 @@ namespace Dart.PowerTCP.Sockets
 			TcpListener started = new TcpListener(new IPEndPoint(address, port));
 			started.Start();
 			listener = started;
+			SynchronizationContext context = SynchronizationContext.Current;
 			Thread acceptor = new Thread(delegate ()
 			{
 				while (listener == started)
@@ -296,9 +330,12 @@ namespace Dart.PowerTCP.Sockets
 					{
 						return;
 					}
-					ConnectionEventHandler handler = Connection;
-					if (handler != null)
-						handler(this, new ConnectionEventArgs(new Tcp(accepted)));
+					Tcp.Post(context, delegate
+					{
+						ConnectionEventHandler handler = Connection;
+						if (handler != null)
+							handler(this, new ConnectionEventArgs(new Tcp(accepted, context)));
+					});
 				}
 			});
 			acceptor.IsBackground = true;
