@@ -4,40 +4,7 @@
 ''' </summary>
 <TestFixture, Order(2)>
 Public Class BridgeTests
-
-    Private f As frmMain
-
-    <SetUp>
-    Public Sub Prepare()
-        f = Gateway.Form
-        Receiver.Flush(True)
-    End Sub
-
-    <TearDown>
-    Public Sub Deactivate()
-        If OnUi(Function() f.UltraButton1.Text) = "Desativar" Then OnUi(Sub() f.UltraButton1.PerformClick())
-    End Sub
-
-    Private Sub Activate(ByVal mode As Integer, ByVal protocol As Integer, ByVal port As Integer)
-        OnUi(Sub()
-                 f.opModo.CheckedIndex = mode
-                 f.cboProtocolo.SelectedIndex = protocol
-                 f.txtIpRemoto.Text = "127.0.0.1"
-                 f.txtPortaRemota.Text = port.ToString()
-                 f.chkLocalHost.Checked = False
-                 f.txtWait.Text = "0"
-                 f.UltraButton1.PerformClick()
-             End Sub)
-        Assert.AreEqual("Desativar", OnUi(Function() f.UltraButton1.Text))
-    End Sub
-
-    Private Function Status(ByVal key As String) As String
-        Return f.UltraStatusBar1.Panels(key).Text
-    End Function
-
-    Private Function Items(ByVal list As ListBox) As String()
-        Return OnUi(Function() list.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToArray())
-    End Function
+    Inherits GatewayTests
 
     <Test>
     Public Sub TransparentClientBridgesAndReconnects()
@@ -86,31 +53,6 @@ Public Class BridgeTests
             End Using
         End Using
     End Sub
-
-    Private Const ALARME As String = "1234181130010015" & vbCr
-    Private Const VIVO_LINHA_OK As String = "1234009AAAAAAAAA" & vbCr
-    Private Const VIVO_SEM_LINHA As String = "1234009AAAAAAAAB" & vbCr
-
-    Private Function ProtocolServer(ByVal timeout As String) As Integer
-        Dim port As Integer
-        Using free As Peer = Peer.Listen()
-            port = free.Port
-        End Using
-        OnUi(Sub()
-                 f.chkLocalHost.Checked = True
-                 f.upReceiver.Value = 2
-                 f.upLineCard.Value = 5
-                 f.chkAck.Checked = True
-                 f.chkAlive.Checked = True
-                 f.chkMsgFalha.Checked = True
-                 f.chkMsgOk.Checked = True
-                 f.ChkMsgFaltaLinha.Checked = True
-                 f.ChkMsgRetLinha.Checked = True
-                 f.txtTimeOutFalha.Text = timeout
-             End Sub)
-        Activate(1, 1, port)
-        Return port
-    End Function
 
     <Test>
     Public Sub ProtocolServerTurnsDeviceMessagesIntoContactID()

@@ -1,0 +1,66 @@
+''' <summary>
+''' What the tests of the running gateway share: activating it in a mode, reading its lists and
+''' status bar, and the device messages they send.
+''' </summary>
+Public MustInherit Class GatewayTests
+
+    Protected f As frmMain
+
+    <SetUp>
+    Public Sub Prepare()
+        f = Gateway.Form
+        Receiver.Flush(True)
+    End Sub
+
+    <TearDown>
+    Public Sub Deactivate()
+        If OnUi(Function() f.UltraButton1.Text) = "Desativar" Then OnUi(Sub() f.UltraButton1.PerformClick())
+    End Sub
+
+    Protected Sub Activate(ByVal mode As Integer, ByVal protocol As Integer, ByVal port As Integer)
+        OnUi(Sub()
+                 f.opModo.CheckedIndex = mode
+                 f.cboProtocolo.SelectedIndex = protocol
+                 f.txtIpRemoto.Text = "127.0.0.1"
+                 f.txtPortaRemota.Text = port.ToString()
+                 f.chkLocalHost.Checked = False
+                 f.txtWait.Text = "0"
+                 f.UltraButton1.PerformClick()
+             End Sub)
+        Assert.AreEqual("Desativar", OnUi(Function() f.UltraButton1.Text))
+    End Sub
+
+    Protected Function Status(ByVal key As String) As String
+        Return f.UltraStatusBar1.Panels(key).Text
+    End Function
+
+    Protected Function Items(ByVal list As ListBox) As String()
+        Return OnUi(Function() list.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToArray())
+    End Function
+
+    Protected Const ALARME As String = "1234181130010015" & vbCr
+    Protected Const VIVO_LINHA_OK As String = "1234009AAAAAAAAA" & vbCr
+    Protected Const VIVO_SEM_LINHA As String = "1234009AAAAAAAAB" & vbCr
+
+    Protected Function ProtocolServer(ByVal timeout As String) As Integer
+        Dim port As Integer
+        Using free As Peer = Peer.Listen()
+            port = free.Port
+        End Using
+        OnUi(Sub()
+                 f.chkLocalHost.Checked = True
+                 f.upReceiver.Value = 2
+                 f.upLineCard.Value = 5
+                 f.chkAck.Checked = True
+                 f.chkAlive.Checked = True
+                 f.chkMsgFalha.Checked = True
+                 f.chkMsgOk.Checked = True
+                 f.ChkMsgFaltaLinha.Checked = True
+                 f.ChkMsgRetLinha.Checked = True
+                 f.txtTimeOutFalha.Text = timeout
+             End Sub)
+        Activate(1, 1, port)
+        Return port
+    End Function
+
+End Class
