@@ -1068,6 +1068,8 @@ Module modMain
                 Next y
                 If tPosLCV >= 0 Then
                     mfrmMain.lstConexoes.Items.RemoveAt(tPosLCV)
+                    ' An entry removed before this connection's place moves that place up by one.
+                    If tPosLCV < tPosLC Then tPosLC -= 1
                 End If
             Else
                 If mListaMortos.ContainsKey(ID) Then
@@ -1089,6 +1091,7 @@ Module modMain
 
             tItem.ID = ID
             tItem.Falhas = tFalhas
+            mListaKeyIDVivos(ID) = Key
 
         End If
 

@@ -52,4 +52,17 @@ Public Class RulesTests
             Assert.AreEqual(vbLf & "25 1234 18 R354 00 C000 " & vbCr & vbLf & "25 1234 18 E351 00 C000 " & vbCr & vbLf & "25 1234 18 R351 00 C000 " & vbCr, ReceiverGets())
         End Using
     End Sub
+
+    <Test>
+    Public Sub ADeviceThatConnectsAgainIsListedOnce()
+        Dim port As Integer = ProtocolServer("180")
+        Using before As Peer = Peer.Connect(port), again As Peer = Peer.Connect(port)
+            before.Send(VIVO_LINHA_OK)
+            before.Receive()
+            again.Send(VIVO_LINHA_OK)
+            again.Receive()
+            WaitFor(Function() Not Items(f.lstConexoes).Any(Function(i) i.StartsWith("ID:0000")))
+            Assert.AreEqual(1, Items(f.lstConexoes).Count(Function(i) i.StartsWith("ID:1234")))
+        End Using
+    End Sub
 End Class
