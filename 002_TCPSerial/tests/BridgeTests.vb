@@ -83,6 +83,8 @@ Public Class BridgeTests
 
     <Test>
     Public Sub ASilentDeviceFailsAndReturns()
+        ' The timeout is typed without leaving its box, so its 45 s minimum is not checked and the
+        ' device fails within seconds.
         Dim port As Integer = ProtocolServer("2")
         Using device As Peer = Peer.Connect(port)
             device.Send(VIVO_LINHA_OK)

@@ -8,9 +8,12 @@ Public Class ConfigurationTests
     <Test, Order(1)>
     Public Sub StartShowsTheMainWindowWithItsTabs()
         Dim f As frmMain = Gateway.Form
-        Assert.AreEqual({"Serial", "TCP", "Enviar", "Força msg"}, OnUi(Function() f.UltraTabControl1.TabPages.Cast(Of TabPage)().Select(Function(p) p.Text).ToArray()))
+        Dim tabs As New List(Of String) From {"Serial", "TCP", "Protocolo", "Enviar", "Força msg"}
+        If OnUi(Function() f.opModo.CheckedIndex) = 0 Then tabs.Remove("Protocolo")
+        Assert.AreEqual(tabs, OnUi(Function() f.UltraTabControl1.TabPages.Cast(Of TabPage)().Select(Function(p) p.Text).ToList()))
         Assert.AreEqual("TCP: Parado", f.UltraStatusBar1.Panels("StatusTCP").Text)
-        Assert.AreEqual("COM1", OnUi(Function() f.cboPorta1.Value))
+        Dim saved As String() = If(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\TCPSerial\Configuracoes")?.GetSubKeyNames(), {})
+        Assert.AreEqual(saved, OnUi(Function() f.cboConfigs.Items.Cast(Of Infragistics.Win.ValueListItem)().Select(Function(i) i.DisplayText).ToArray()))
     End Sub
 
     <Test>

@@ -18,6 +18,7 @@ Module Gateway
 
     Private mForm As frmMain
     Private mSocat As Process
+    Private mUi As Thread
     Private mAnswered As New HashSet(Of Form)
 
     Public ReadOnly Property Form As frmMain
@@ -40,10 +41,10 @@ Module Gateway
         user.IsBackground = True
         user.Start()
 
-        Dim ui As New Thread(AddressOf modMain.Main)
-        ui.IsBackground = True
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.Start()
+        mUi = New Thread(AddressOf modMain.Main)
+        mUi.IsBackground = True
+        mUi.SetApartmentState(ApartmentState.STA)
+        mUi.Start()
         mForm = WaitFor(Function() OpenForms().OfType(Of frmMain)().FirstOrDefault(Function(f) f.Visible))
 
         Receiver = New SerialConnection()
@@ -55,6 +56,7 @@ Module Gateway
     Public Sub [Stop]()
         If mForm Is Nothing Then Return
         OnUi(Sub() mForm.Close())
+        mUi.Join(5000)
         Receiver.Dispose()
         mSocat.Kill()
         Environment.CurrentDirectory = Path.GetTempPath()

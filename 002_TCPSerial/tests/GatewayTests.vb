@@ -6,11 +6,24 @@ Public MustInherit Class GatewayTests
 
     Protected f As frmMain
 
+    ''' <summary>
+    ''' Each test starts from the message formats of a new configuration, whatever the saved one
+    ''' loaded at the start holds.
+    ''' </summary>
     <SetUp>
     Public Sub Prepare()
         f = Gateway.Form
         Receiver.Flush(True)
+        mFormatoMensagemFalha = Formato("E", "354")
+        mFormatoMensagemRetorno = Formato("R", "354")
+        mFormatoMensagemFalta = Formato("E", "351")
+        mFormatoMensagemRetLinha = Formato("R", "351")
     End Sub
+
+    Private Shared Function Formato(ByVal qualifier As String, ByVal code As String) As strcMsgFormato
+        Return New strcMsgFormato With {.ACCT = "99990", .MessageType = "18", .EventQualifier = qualifier, .EventCode = code,
+                                        .Group = "00", .Origem = "C", .Zone = "000", .IsContactID = True}
+    End Function
 
     <TearDown>
     Public Sub Deactivate()

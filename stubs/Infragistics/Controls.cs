@@ -101,9 +101,13 @@ namespace Infragistics.Win
 			return DisplayText ?? Convert.ToString(DataValue);
 		}
 
+		/// <summary>
+		/// The same value, or the same text in any case, as a name typed by a user.
+		/// </summary>
 		internal bool Matches(object value)
 		{
-			return Equals(DataValue, value) || (value != null && Convert.ToString(DataValue) == Convert.ToString(value));
+			return Equals(DataValue, value) ||
+				(value != null && string.Equals(Convert.ToString(DataValue), Convert.ToString(value), StringComparison.OrdinalIgnoreCase));
 		}
 	}
 
@@ -304,11 +308,13 @@ namespace Infragistics.Win.UltraWinEditors
 
 	/// <summary>
 	/// A drop-down list of ValueListItems. Value is the DataValue of the selected item or, in
-	/// DropDown style, the text typed; setting it selects the item with that DataValue.
+	/// DropDown style, the text typed over it; setting it selects the item with that DataValue, or
+	/// types the value when no item has it.
 	/// </summary>
 	public class UltraComboEditor : ComboBox, ISupportInitialize
 	{
 		private readonly ValueListItemsCollection items;
+		private bool typed;
 
 		public UltraComboEditor()
 		{
@@ -333,16 +339,25 @@ namespace Infragistics.Win.UltraWinEditors
 			get
 			{
 				ValueListItem item = SelectedItem as ValueListItem;
-				if (item != null)
-					return item.DataValue;
-				return DropDownStyle == DropDownStyle.DropDown ? Text : null;
+				if (DropDownStyle == DropDownStyle.DropDownList || (item != null && !typed))
+					return item == null ? null : item.DataValue;
+				return Text;
 			}
 			set
 			{
 				int index = items.IndexOf(value);
-				SelectedIndex = index;
-				if (index < 0 && DropDownStyle == DropDownStyle.DropDown)
+				if (index >= 0 || DropDownStyle == DropDownStyle.DropDownList)
+				{
+					SelectedIndex = index;
+					typed = false;
+					if (index >= 0)
+						Text = items[index].ToString();
+				}
+				else
+				{
 					Text = Convert.ToString(value);
+					typed = true;
+				}
 			}
 		}
 
@@ -356,15 +371,21 @@ namespace Infragistics.Win.UltraWinEditors
 
 		protected override void OnSelectedIndexChanged(EventArgs e)
 		{
+			typed = false;
 			base.OnSelectedIndexChanged(e);
 			Raise(SelectionChanged);
 			Raise(ValueChanged);
 		}
 
+		/// <summary>
+		/// Text the user types counts as the value until an item is chosen.
+		/// </summary>
 		protected override void OnTextChanged(EventArgs e)
 		{
+			if (Focused)
+				typed = true;
 			base.OnTextChanged(e);
-			if (SelectedIndex < 0)
+			if (typed || SelectedIndex < 0)
 				Raise(ValueChanged);
 		}
 
