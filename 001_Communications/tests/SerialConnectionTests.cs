@@ -82,6 +82,27 @@ public class SerialConnectionTests
 	}
 
 	[Test]
+	public void ClosedAndOpenedAgainRaisesDataAvailableOncePerInput()
+	{
+		far.WaitMethod = WaitMethod.Event;
+		far.Close();
+		far.Open(true);
+		int raised = 0;
+		EventHandler handler = delegate
+		{
+			Interlocked.Increment(ref raised);
+			Thread.Sleep(100);
+			far.Read(new byte[16], 0, 16);
+		};
+		far.DataAvailable += handler;
+		near.Write("ping");
+		Thread.Sleep(1000);
+		far.DataAvailable -= handler;
+		far.WaitMethod = WaitMethod.Epsilon;
+		Assert.AreEqual(1, raised);
+	}
+
+	[Test]
 	public void ReadsLinesAndUntilAMatch()
 	{
 		near.Write("first\r\nsecond\nATZ OK tail ERROR");

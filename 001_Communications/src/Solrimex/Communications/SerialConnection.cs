@@ -38,6 +38,10 @@ namespace Solrimex.Communications
 		private int peeked = -1;
 		private SerialOptions options = SerialOptions.FromString("COM1@115200-none-8-1/dtr/rts/cts-rts");
 		private int readTimeOut = 1000, writeTimeOut = 1000;
+		// The one watcher of the current open; Close takes it under the lock that each call of
+		// DataAvailable holds, so no handler runs once Close has begun.
+		private Thread watcher;
+		private readonly object watching = new object();
 
 		/// <summary>
 		/// Raised from a background thread while the port is open, whenever input is waiting.
@@ -96,7 +100,7 @@ namespace Solrimex.Communications
 			set_signal(handle, SignalRts, options.EnableRts);
 			peeked = -1;
 			fd = handle;
-			Thread watcher = new Thread(Watch);
+			watcher = new Thread(Watch);
 			watcher.IsBackground = true;
 			watcher.Start(handle);
 		}
@@ -113,10 +117,18 @@ namespace Solrimex.Communications
 
 		public override void Close()
 		{
-			int handle = fd;
-			fd = -1;
-			if (handle >= 0)
-				close_serial(handle);
+			Thread stopped;
+			lock (watching)
+			{
+				int handle = fd;
+				fd = -1;
+				stopped = watcher;
+				watcher = null;
+				if (handle >= 0)
+					close_serial(handle);
+			}
+			if (stopped != null && stopped != Thread.CurrentThread)
+				stopped.Join();
 		}
 
 		public override int Available
@@ -197,15 +209,19 @@ namespace Solrimex.Communications
 		private void Watch(object state)
 		{
 			int handle = (int)state;
-			while (fd == handle)
+			// A quick Close and Open can give the same handle back, so the watcher looks for itself.
+			while (watcher == Thread.CurrentThread)
 			{
 				int error;
 				bool ready = poll_serial(handle, out error, WaitMethod == WaitMethod.Epsilon ? 1 : 200);
 				EventHandler handler = DataAvailable;
-				if (ready && fd == handle && handler != null && Available > 0)
-					handler(this, EventArgs.Empty);
-				else if (ready || error != 0)
-					Thread.Sleep(10);
+				lock (watching)
+				{
+					if (ready && watcher == Thread.CurrentThread && handler != null && Available > 0)
+						handler(this, EventArgs.Empty);
+					else if (ready || error != 0)
+						Thread.Sleep(10);
+				}
 			}
 		}
 	}
