@@ -1059,6 +1059,8 @@ Module modMain
                 tFalhas = tItemC.Falhas
                 mListaKeyIDVivos.Remove(ID)
                 mListaVivos.Remove(have_id)
+                ' The connection whose entry this one takes is closed, so it cannot go on unlisted.
+                mServer.Close(have_id)
                 Dim tPosLCV As Integer = -1
                 For y = 0 To mfrmMain.lstConexoes.Items.Count - 1
                     If ID = CType(mfrmMain.lstConexoes.Items(y), strcItemConexoes).ID Then
@@ -1091,7 +1093,8 @@ Module modMain
 
             tItem.ID = ID
             tItem.Falhas = tFalhas
-            mListaKeyIDVivos(ID) = Key
+            ' "0000" means no ID yet: it stands for no device.
+            If ID <> "0000" Then mListaKeyIDVivos(ID) = Key
 
         End If
 

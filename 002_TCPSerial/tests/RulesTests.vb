@@ -59,10 +59,14 @@ Public Class RulesTests
         Using before As Peer = Peer.Connect(port), again As Peer = Peer.Connect(port)
             before.Send(VIVO_LINHA_OK)
             before.Receive()
+            Captions.Clear()
             again.Send(VIVO_LINHA_OK)
             again.Receive()
             WaitFor(Function() Not Items(f.lstConexoes).Any(Function(i) i.StartsWith("ID:0000")))
             Assert.AreEqual(1, Items(f.lstConexoes).Count(Function(i) i.StartsWith("ID:1234")))
+            ' The gateway closes the connection whose entry was taken, and shows no error box.
+            Assert.IsNull(before.Receive())
+            Assert.IsEmpty(Captions)
         End Using
     End Sub
 End Class
