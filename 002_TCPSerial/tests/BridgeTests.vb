@@ -50,6 +50,12 @@ Public Class BridgeTests
                 Assert.AreEqual("to all", two.Receive())
                 one.Close()
                 WaitFor(Function() Items(f.lstConexoes).Length = 1)
+                ' Deactivating with a client still connected closes it and shows no error box.
+                Captions.Clear()
+                OnUi(Sub() f.UltraButton1.PerformClick())
+                Assert.IsNull(two.Receive())
+                Thread.Sleep(1000)
+                Assert.IsEmpty(Captions)
             End Using
         End Using
     End Sub

@@ -54,7 +54,8 @@ namespace Dart.PowerTCP.Sockets
 	/// One TCP connection, made with Connect or accepted by a Server. With AutoReceive on, what
 	/// arrives is raised through EndReceive; a remote close arrives as a segment of 0 bytes.
 	/// Events go, in order, through the synchronization context of the thread that created the
-	/// connection or started its server (a form's thread), else straight from the socket's thread.
+	/// connection or started its server (a form's thread), else straight from the socket's thread;
+	/// only a Close made on that thread tells ConnectedChanged before it returns.
 	/// </summary>
 	public class Tcp : Component
 	{
@@ -176,7 +177,7 @@ namespace Dart.PowerTCP.Sockets
 			if (closing == null)
 				return;
 			closing.Close();
-			OnConnectedChanged();
+			OnConnectedChanged(true);
 		}
 
 		protected override void Dispose(bool disposing)
@@ -223,14 +224,18 @@ namespace Dart.PowerTCP.Sockets
 			receiver.Start();
 		}
 
-		private void OnConnectedChanged()
+		private void OnConnectedChanged(bool closedHere = false)
 		{
-			Post(context, delegate
+			Action tell = delegate
 			{
 				EventHandler handler = ConnectedChanged;
 				if (handler != null)
 					handler(this, EventArgs.Empty);
-			});
+			};
+			if (closedHere && SynchronizationContext.Current == context)
+				tell();
+			else
+				Post(context, tell);
 		}
 
 		private void OnTrace(Exception e)
