@@ -359,11 +359,13 @@ Partial Public Class frmMain
         MsgRetorno2 = MontaMsgRetlinha("ACCT")
 
 
-        Me.lblMsgFalha.Text = MsgFalha
-        Me.lblMsgOk.Text = MsgRetorno
+        ' A one-line label draws nothing of a line that starts with a line feed: it shows the line
+        ' without its line ends.
+        Me.lblMsgFalha.Text = MsgFalha.Trim(ControlChars.Lf, ControlChars.Cr)
+        Me.lblMsgOk.Text = MsgRetorno.Trim(ControlChars.Lf, ControlChars.Cr)
 
-        Me.LblMsgFalta.Text = MsgFalta
-        Me.LblMsgRetorno.Text = MsgRetorno2
+        Me.LblMsgFalta.Text = MsgFalta.Trim(ControlChars.Lf, ControlChars.Cr)
+        Me.LblMsgRetorno.Text = MsgRetorno2.Trim(ControlChars.Lf, ControlChars.Cr)
     End Sub
 
 

@@ -86,7 +86,7 @@ Public Class ConfigurationTests
             OnUi(Sub() button.PerformClick())
             Assert.AreEqual(i < 2, fixedShown)
             Dim account As String = IIf(i < 2, "4321", "ACCT")
-            Assert.AreEqual(vbLf & "25 " & account & " 18 " & codes(i).Substring(0, 1) & "602 00 C000 " & vbCr, OnUi(Function() labels(i).Text))
+            Assert.AreEqual("25 " & account & " 18 " & codes(i).Substring(0, 1) & "602 00 C000 ", OnUi(Function() labels(i).Text))
 
             Gateway.OnDialog = Sub(d As Form)
                                    CType(d, frmMsg).txtEventCode.Text = "999"

@@ -588,6 +588,7 @@ namespace Infragistics.Win.UltraWinTabControl
 		/// </summary>
 		internal void ShowTabs()
 		{
+			TabPage selected = SelectedTab;
 			int position = 0;
 			for (int i = 0; i < Tabs.Count; i++)
 			{
@@ -600,6 +601,27 @@ namespace Infragistics.Win.UltraWinTabControl
 				if (tab.Visible)
 					position++;
 			}
+			// The selected tab stays selected, with its own page, whichever others come or go; when
+			// it went itself, the tab now in its place shows its page.
+			if (selected != null && TabPages.Contains(selected))
+				SelectedTab = selected;
+			else if (SelectedTab != null)
+			{
+				int index = SelectedIndex;
+				SelectedIndex = -1;
+				SelectedIndex = index;
+			}
+		}
+
+		/// <summary>
+		/// Scales the pages of hidden tabs too, which are out of TabPages while the form scales.
+		/// </summary>
+		protected override void ScaleCore(float dx, float dy)
+		{
+			base.ScaleCore(dx, dy);
+			for (int i = 0; i < Tabs.Count; i++)
+				if (!TabPages.Contains(Tabs[i].TabPage))
+					Tabs[i].TabPage.Scale(dx, dy);
 		}
 
 		void ISupportInitialize.BeginInit() { }
@@ -654,7 +676,13 @@ namespace Infragistics.Win.UltraWinStatusBar
 		public bool Visible
 		{
 			get { return Label.Available; }
-			set { Label.Available = value; }
+			set
+			{
+				Label.Available = value;
+				// Drawn at once, not at the next change of another panel.
+				if (Label.Owner != null)
+					Label.Owner.PerformLayout();
+			}
 		}
 
 		public Appearance Appearance
