@@ -603,7 +603,9 @@ namespace Infragistics.Win.UltraWinTabControl
 			}
 			// The selected tab stays selected, with its own page, whichever others come or go; when
 			// it went itself, the tab now in its place shows its page.
-			if (selected != null && TabPages.Contains(selected))
+			if (selected == null)
+				return;
+			if (TabPages.Contains(selected))
 				SelectedTab = selected;
 			else if (SelectedTab != null)
 			{
