@@ -170,7 +170,7 @@ namespace Solrimex.Communications
 		public string ReadUntil(int maxCount, string match, ref bool found)
 		{
 			found = false;
-			Regex r = new Regex(match,RegexOptions.IgnoreCase);
+			Regex r = new Regex(Regex.Escape(match),RegexOptions.IgnoreCase);
 
 			// The capacity cap is maxCount, so maxCount must be at least 1 (and not negative) or
 			// construction throws. With maxCount 100 the initial capacity is 10.

@@ -118,9 +118,9 @@ namespace Solrimex.Communications
 			set
 			{
 				if (value < 5)
-					throw new ArgumentOutOfRangeException("Data bits must be 5 to 8");
+					throw new ArgumentOutOfRangeException(nameof(value), "Data bits must be 5 to 8");
 				if (value > 8)
-					throw new ArgumentOutOfRangeException("Data bits must be 5 to 8");
+					throw new ArgumentOutOfRangeException(nameof(value), "Data bits must be 5 to 8");
 				dataBits = value;
 			}
 		}
@@ -250,11 +250,11 @@ namespace Solrimex.Communications
 			if (BaudRate < 1)
 				throw new ArgumentOutOfRangeException("Baud Rate must be greater than 0 bits per second.");
 			if (DataBits < 5)
-				throw new ArgumentOutOfRangeException("Data Bits must be at least 5.");
+				throw new ArgumentOutOfRangeException(nameof(DataBits), "Data Bits must be at least 5.");
 			if (Parity != Parity.None && DataBits == 8)
 				throw new ArgumentException("8 Data bits with parity is not supported.");
 			if (DataBits > 8)
-				throw new ArgumentOutOfRangeException("Data Bits must be no more than 8.");
+				throw new ArgumentOutOfRangeException(nameof(DataBits), "Data Bits must be no more than 8.");
 		}
 
 		/// <summary>
