@@ -52,7 +52,7 @@ Partial Public Class frmMain
         Call AddKeyCfg()
 
         ' Integer.Parse throws on an empty or non-numeric timeout. The message box then shows, and
-        ' AddNewConfig below still runs with whatever fields were set before the throw.
+        ' nothing is written, so the stored values stay as they were.
         Try
             strcRegConfig.Baud = Me.cboBaud1.Value
             strcRegConfig.DataBits = Me.cboData1.Value
@@ -130,24 +130,28 @@ Partial Public Class frmMain
             strcRegConfig.FormatoMsgRetLinha.ACCT = mFormatoMensagemRetLinha.ACCT
         Catch ex As Exception
             MsgBox("Erro Posição 10" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
-
+            Exit Sub
         End Try
         Call AddNewConfig(strcRegConfig)
 
     End Sub
 
     ''' <summary>
-    ''' There is no Try here or in btnEliminar_Click, so any exception from opening or deleting
-    ''' reaches the caller. DeleteSubKey throws if the name does not exist or if the key has subkeys
-    ''' of its own.
+    ''' DeleteSubKey throws if the name does not exist or if the key has subkeys of its own. Any
+    ''' exception from opening or deleting is reported as position 18, and the key is closed.
     ''' </summary>
     Private Sub EliminarCfg(ByVal Nome As String)
         Dim objRegKey As RegistryKey
 
-        objRegKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\TCPSerial\Configuracoes", True)
+        Try
+            objRegKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\TCPSerial\Configuracoes", True)
 
-        objRegKey.DeleteSubKey(Nome)
-        objRegKey.Close()
+            objRegKey.DeleteSubKey(Nome)
+        Catch ex As Exception
+            MsgBox("Erro Posição 18" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
+        Finally
+            If Not objRegKey Is Nothing Then objRegKey.Close()
+        End Try
     End Sub
 
     Private Sub btnSalvar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSalvar.Click
@@ -209,7 +213,7 @@ Partial Public Class frmMain
 
             objRegValueNames = objRegKey.GetSubKeyNames()
 
-            If Not objRegValueNames Is Nothing Then
+            If Not objRegValueNames Is Nothing AndAlso objRegValueNames.Length > 0 Then
                 For i = 0 To objRegValueNames.GetUpperBound(0)
                     ' Each name is both the item value and its display text, so Value and Text
                     ' agree.
@@ -238,8 +242,8 @@ Partial Public Class frmMain
 
         KeyName = cboConfigs.Value
 
+        Dim objRegKey As RegistryKey
         Try
-            Dim objRegKey As RegistryKey
             objRegKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\TCPSerial\Configuracoes\" & KeyName, False)
 
             cboPorta1.Value = objRegKey.GetValue(KEY_PORTA)
@@ -339,9 +343,10 @@ Partial Public Class frmMain
 
             ShowMsgFalhaRetorno(ID1, ID2)
 
-            objRegKey.Close()
         Catch ex As Exception
             MsgBox("Erro Posição 11" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
+        Finally
+            If Not objRegKey Is Nothing Then objRegKey.Close()
         End Try
     End Sub
 
@@ -380,7 +385,7 @@ Partial Public Class frmMain
             Dim ObjRegKey As RegistryKey
 
             objRegKey = Registry.LocalMachine.OpenSubKey("SOFTWARE", True)
-            objRegKey.CreateSubKey(APPNAME)
+            objRegKey.CreateSubKey(APPNAME).Close()
             objRegKey.Close()
         Catch ex As Exception
             MsgBox("Erro Posição 12" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
@@ -393,7 +398,7 @@ Partial Public Class frmMain
             Dim Key As RegistryKey
 
             Key = Registry.LocalMachine.OpenSubKey("SOFTWARE\TCPSerial", True)
-            Key.CreateSubKey(SEC_CFG)
+            Key.CreateSubKey(SEC_CFG).Close()
             Key.Close()
         Catch ex As Exception
             MsgBox("Erro Posição 13" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
@@ -410,7 +415,7 @@ Partial Public Class frmMain
             Dim Key As RegistryKey
 
             Key = Registry.LocalMachine.OpenSubKey("SOFTWARE\TCPSerial\Configuracoes", True)
-            Key.CreateSubKey(Nome)
+            Key.CreateSubKey(Nome).Close()
             Key.Close()
 
         Catch ex As Exception

@@ -202,6 +202,8 @@ Partial Public Class frmMain
 
     Private Sub DesfazAtivar()
         mAtivado = False
+        FinalizaTimers()
+        mSerial.Close()
         UltraButton1.Text = "Ativar"
         UltraButton1.ForeColor = Color.DarkGreen
     End Sub
@@ -238,10 +240,10 @@ Partial Public Class frmMain
         ChkMsgRetLinha.Enabled = Not mAtivado
         ChkMsgFaltaLinha.Enabled = Not mAtivado
 
-        lblMsgFalha.Enabled = Not mAtivado
-        lblMsgOk.Enabled = Not mAtivado
-        LblMsgRetorno.Enabled = Not mAtivado
-        LblMsgFalta.Enabled = Not mAtivado
+        lblMsgFalha.Enabled = Not mAtivado And chkMsgFalha.Checked
+        lblMsgOk.Enabled = Not mAtivado And chkMsgOk.Checked
+        LblMsgRetorno.Enabled = Not mAtivado And ChkMsgRetLinha.Checked
+        LblMsgFalta.Enabled = Not mAtivado And ChkMsgFaltaLinha.Checked
         btnMsgFalha.Enabled = Not mAtivado
         btnMsgOk.Enabled = Not mAtivado
         BtnMsgRetorno.Enabled = Not mAtivado
@@ -271,9 +273,13 @@ Partial Public Class frmMain
 
         Dim retErro As Boolean = False
         Dim mIPRemoto As String = txtIpRemoto.Text
-        ' Integer.Parse throws on a non-numeric port. The Catch in DoAtivar reports it, with the
-        ' activation flag already set.
-        Dim mPortaRemota As Integer = Integer.Parse(txtPortaRemota.Text)
+        ' A port that is not a number is reported and fails the start, so DoAtivar rolls the
+        ' activation back.
+        Dim mPortaRemota As Integer
+        If Not Integer.TryParse(txtPortaRemota.Text, mPortaRemota) Then
+            ShowValorInvalido()
+            Return True
+        End If
 
         Select Case opModo.CheckedIndex
             Case 0
@@ -442,7 +448,7 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' The alive, ACK, receiver, line-card, timeout and message-format controls are usable only for
-    ''' protocol index 1 or 2.
+    ''' protocol index 1 or 2, and each format button only while its checkbox is checked.
     ''' </summary>
     Private Sub SetStatusControles()
         chkAlive.Enabled = cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2
@@ -454,10 +460,10 @@ Partial Public Class frmMain
         chkMsgOk.Enabled = cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2
         ChkMsgFaltaLinha.Enabled = cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2
         ChkMsgRetLinha.Enabled = cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2
-        btnMsgFalha.Enabled = cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2
-        btnMsgOk.Enabled = cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2
-        BtnMsgFalta.Enabled = cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2
-        BtnMsgRetorno.Enabled = cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2
+        btnMsgFalha.Enabled = (cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2) And chkMsgFalha.Checked
+        btnMsgOk.Enabled = (cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2) And chkMsgOk.Checked
+        BtnMsgFalta.Enabled = (cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2) And ChkMsgFaltaLinha.Checked
+        BtnMsgRetorno.Enabled = (cboProtocolo.SelectedIndex = 1 Or cboProtocolo.SelectedIndex = 2) And ChkMsgRetLinha.Checked
         ' This reapplies the localhost rule after setStatus may have enabled the IP box.
         txtIpRemoto.Enabled = Not chkLocalHost.Checked
     End Sub
@@ -629,6 +635,8 @@ Partial Public Class frmMain
 
         Catch ex As Exception
 
+        Finally
+            dlgMsg.Dispose()
         End Try
     End Sub
 

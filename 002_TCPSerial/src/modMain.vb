@@ -128,6 +128,10 @@ Module modMain
     End Structure
 
     Private Sub ShowNumMsg()
+        If mfrmMain.InvokeRequired Then
+            mfrmMain.BeginInvoke(New MethodInvoker(AddressOf ShowNumMsg))
+            Return
+        End If
         mfrmMain.UltraStatusBar1.Panels("MsgTcp").Text = "RX TCP: " & nMsgRXTcp.ToString
         mfrmMain.UltraStatusBar1.Panels("MsgCom").Text = "RX COM: " & nMsgRXCOM.ToString
     End Sub
@@ -145,6 +149,9 @@ Module modMain
 
         mThreadTxSerial = New Thread(AddressOf tTXSerial)
         mfrmMain = New frmMain
+        ' The timers' handlers change the form, so they run on its thread.
+        mTimerTimeElapsed.SynchronizingObject = mfrmMain
+        mTimerFalhaCom.SynchronizingObject = mfrmMain
         IniControls()
         Try
             mfrmMain.ShowDialog()
@@ -358,7 +365,13 @@ Module modMain
 #End Region
 
 #Region "Eventos de Mensagens COM"
+    ' The client's connection thread tells of each attempt: the status bar is changed on the
+    ' form's thread.
     Private Sub mClient_Connecting() Handles mClient.Connecting
+        If mfrmMain.InvokeRequired Then
+            mfrmMain.BeginInvoke(New MethodInvoker(AddressOf mClient_Connecting))
+            Return
+        End If
         mfrmMain.UltraStatusBar1.Panels("StatusTCP").Appearance.ForeColor = Drawing.Color.Blue
         mfrmMain.UltraStatusBar1.Panels("StatusTCP").Text = "TCP: Conectando..."
     End Sub
@@ -402,6 +415,13 @@ Module modMain
         Dim tStr As String
         Dim tItem As strcItemLista
 
+        ' The list belongs to the form's thread: a call from another thread, such as the serial
+        ' transmit thread, is handed to it, in order.
+        If mfrmMain.InvokeRequired Then
+            mfrmMain.BeginInvoke(New Action(Of String, enTiposMsg, String)(AddressOf AddListaMsg), Msg, tipo, IP)
+            Return
+        End If
+
         Select Case tipo
             Case enTiposMsg.COM
                 tStr = " -> [COM] - Porta: " & mfrmMain.cboPorta1.SelectedText & " - "
@@ -434,6 +454,10 @@ Module modMain
     End Sub
 
     Private Sub mClient_ConnectionFailed() Handles mClient.ConnectionFailed
+        If mfrmMain.InvokeRequired Then
+            mfrmMain.BeginInvoke(New MethodInvoker(AddressOf mClient_ConnectionFailed))
+            Return
+        End If
         mfrmMain.UltraStatusBar1.Panels("StatusTCP").Appearance.ForeColor = Drawing.Color.IndianRed
         mfrmMain.UltraStatusBar1.Panels("StatusTCP").Text = "TCP: Falha Conexão"
     End Sub
@@ -800,6 +824,7 @@ Module modMain
                     End If
                 Next j
                 mfrmMain.lstConexoes.Items.RemoveAt(i)
+                mListaVivos.Remove(Key)
 
             End If
 
@@ -837,6 +862,7 @@ Module modMain
 
             sent = mSerial.Write(tBuffer, 0, Dados.Length)
         Catch ex As Exception
+            AddListaMsg("ERRO NA ESCRITA: " & ex.Message & " - " & Dados.Trim(ControlChars.Lf, ControlChars.Cr), enTiposMsg.COM, "")
         Finally
             mMutex.ReleaseMutex()
         End Try
@@ -1100,8 +1126,12 @@ Module modMain
 
         tItem.DataAlive = Now
 
-        mListaVivos.Add(CType(Key, Long), tItem)
-        mfrmMain.lstConexoes.Items.Insert(tPosLC, tItem)
+        ' A connection whose row is gone, closed or replaced while its message was on the way, is
+        ' not listed again.
+        If tPosLC >= 0 Then
+            mListaVivos.Add(CType(Key, Long), tItem)
+            mfrmMain.lstConexoes.Items.Insert(tPosLC, tItem)
+        End If
 
         LockListaConectados.ReleaseMutex()
 
@@ -1155,14 +1185,14 @@ Module modMain
                     If mListaMortos.ContainsKey(tItem.ID) Then
                         mListaMortos.Remove(tItem.ID)
                         Dim tPosLCD As Integer = -1
-                        For y = 0 To mfrmMain.lstConexoes.Items.Count - 1
-                            If Key = CType(mfrmMain.lstConexoes.Items(y), strcItemConexoes).Key Then
-                                tPosLCD = x
+                        For y = 0 To mfrmMain.lstDesconectados.Items.Count - 1
+                            If tItem.ID = CType(mfrmMain.lstDesconectados.Items(y), strcItemConexoes).ID Then
+                                tPosLCD = y
                                 Exit For
                             End If
                         Next y
                         If tPosLCD >= 0 Then
-                            mfrmMain.lstConexoes.Items.RemoveAt(tPosLCD)
+                            mfrmMain.lstDesconectados.Items.RemoveAt(tPosLCD)
                         End If
                     Else
                         tItem.Falhas += 1

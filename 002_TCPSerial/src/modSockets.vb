@@ -167,8 +167,9 @@ Module modSockets
         Sub New(ByVal IP As String, ByVal Porta As Integer)
 
             'Variáveis de controle
-            Me.mPorta = Me.mClient.RemoteEndPoint.Port
-            Me.mIP = Me.mClient.RemoteEndPoint.Address.ToString
+            Me.mClient = New Tcp
+            Me.mPorta = Porta
+            Me.mIP = IP
             Me.mClient.AutoReceive = True
         End Sub
 

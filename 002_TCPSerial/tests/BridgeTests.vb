@@ -8,6 +8,17 @@ Public Class BridgeTests
 
     <Test>
     Public Sub TransparentClientBridgesAndReconnects()
+        ' A port that is not a number, as a loaded configuration can hold, fails the start: the
+        ' gateway stays off, with its serial port closed and its settings open to change.
+        OnUi(Sub()
+                 f.opModo.CheckedIndex = 0
+                 f.txtPortaRemota.Text = "abc"
+             End Sub)
+        Assert.AreEqual({"Aviso"}, MessagesDuring(Sub() f.UltraButton1.PerformClick()))
+        Assert.AreEqual("Ativar", OnUi(Function() f.UltraButton1.Text))
+        Assert.IsFalse(mSerial.IsOpen)
+        Assert.IsTrue(OnUi(Function() f.btnSalvar.Enabled))
+
         Using server As Peer = Peer.Listen()
             Activate(0, 0, server.Port)
             Assert.IsTrue(server.Accept())

@@ -43,8 +43,22 @@ Public Class ConfigurationTests
         Assert.AreEqual(2, OnUi(Function() f.cboProtocolo.SelectedIndex))
         Assert.AreEqual("3", OnUi(Function() f.upReceiver.Text))
 
+        ' A failure timeout that is not a number stops the save before anything is written.
+        OnUi(Sub()
+                 f.cboBaud1.Value = 38400
+                 f.txtTimeOutFalha.Text = ""
+             End Sub)
+        Assert.AreEqual({"Modificar Configuração", "TCPSerial"}, MessagesDuring(Sub() f.btnSalvar.PerformClick()))
+        Assert.AreEqual(19200, Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\TCPSerial\Configuracoes\Teste").GetValue("Baud"))
+        OnUi(Sub() f.txtTimeOutFalha.Text = "180")
+
         Assert.AreEqual({"Atenção"}, MessagesDuring(Sub() f.btnEliminar.PerformClick()))
         Assert.IsNull(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\TCPSerial\Configuracoes\Teste"))
+        ' A name that is not saved is refused with a message, and the program goes on.
+        Assert.AreEqual({"Atenção", "TCPSerial"}, MessagesDuring(Sub()
+                                                                   f.cboConfigs.Value = "Teste"
+                                                                   f.btnEliminar.PerformClick()
+                                                               End Sub))
     End Sub
 
     <Test>

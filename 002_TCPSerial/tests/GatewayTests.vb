@@ -13,6 +13,8 @@ Public MustInherit Class GatewayTests
     <SetUp>
     Public Sub Prepare()
         f = Gateway.Form
+        ' A change to the form from any thread but its own fails the run.
+        Control.CheckForIllegalCrossThreadCalls = True
         Receiver.Flush(True)
         mFormatoMensagemFalha = Formato("E", "354")
         mFormatoMensagemRetorno = Formato("R", "354")
