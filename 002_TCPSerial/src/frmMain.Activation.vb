@@ -113,7 +113,7 @@ Partial Public Class frmMain
             Reg.Close()
         Catch ex As Exception
             ' Any registry error is only reported, and the config is left partly written.
-            MsgBox("Erro Posição 15" + Chr(13) + Chr(10) + ex.Message, MsgBoxStyle.Exclamation)
+            MsgBox("Erro Posição 15" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Function
 
@@ -152,9 +152,9 @@ Partial Public Class frmMain
                 ' Deactivating clears the error list and resets status panel 6 to the OK text and
                 ' first image.
                 erros.Clear()
-                UltraStatusBar1.Panels.Item(6).Appearance.ForeColor = Color.Black
-                UltraStatusBar1.Panels.Item(6).Appearance.Image = ImageList1.Images(0)
-                UltraStatusBar1.Panels.Item(6).Text = "Status:OK"
+                UltraStatusBar1.Panels("Erros").Appearance.ForeColor = Color.Black
+                UltraStatusBar1.Panels("Erros").Appearance.Image = ImageList1.Images(0)
+                UltraStatusBar1.Panels("Erros").Text = "Status:OK"
 
             End If
 
@@ -195,7 +195,7 @@ Partial Public Class frmMain
             ShowFormHeader()
 
         Catch ex As Exception
-            MsgBox("Erro Posição 16" + Chr(13) + Chr(10) + ex.Message, MsgBoxStyle.Exclamation)
+            MsgBox("Erro Posição 16" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
@@ -376,7 +376,7 @@ Partial Public Class frmMain
 
         Try
             mSerial.Options = opcoes
-            mSerial.WaitMethod = CType(1, Solrimex.Communications.WaitMethod)
+            mSerial.WaitMethod = Solrimex.Communications.WaitMethod.Event
             mSerial.ReadTimeOut = 0
             mSerial.Open()
         Catch ex As Exception
@@ -437,7 +437,7 @@ Partial Public Class frmMain
             End Select
 
         Catch ex As Exception
-            MsgBox("Erro Posição 17" + Chr(13) + Chr(10) + ex.Message, MsgBoxStyle.Exclamation)
+            MsgBox("Erro Posição 17" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -644,7 +644,7 @@ Partial Public Class frmMain
         Dim i As Integer = 0
 
         Do
-            txtSend.Text &= "0000009AAAAAAAAA"
+            txtSend.Text &= ACK
 
             i += 1
         Loop While i <= 2000

@@ -156,7 +156,7 @@ Module modMain
         Try
             mfrmMain.ShowDialog()
         Catch Erro
-            MsgBox("Erro Posição 1" & vbNewLine & Erro.Message, 48)
+            MsgBox("Erro Posição 1" & vbNewLine & Erro.Message, MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
@@ -173,7 +173,7 @@ Module modMain
                 mTimerFalhaCom.Start()
             End If
         Catch Erro
-            MsgBox("Erro Posição 2" & vbNewLine & Erro.Message, 48)
+            MsgBox("Erro Posição 2" & vbNewLine & Erro.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -328,7 +328,7 @@ Module modMain
             LockCacheSerial.ReleaseMutex()
 
             If mSerial.IsOpen Then
-                AddListaMsg(tCache, 1, 0)
+                AddListaMsg(tCache, enTiposMsg.COM, 0)
                 nMsgRXCOM += 1
                 ShowNumMsg()
 
@@ -483,7 +483,7 @@ Module modMain
             nMsgRXTcp += 1
             ShowNumMsg()
 
-            AddListaMsg(Mensagem(i), 0, mfrmMain.txtIpRemoto.Text)
+            AddListaMsg(Mensagem(i), enTiposMsg.TCP, mfrmMain.txtIpRemoto.Text)
 
             If GetModoVias() <> enVias.DesabilitarSaidaSerial Then
                 If mSerial.IsOpen Then
@@ -560,9 +560,9 @@ Module modMain
 
                     If tId <> "0000" Then
                         If CDbl(mFormatoMensagemRetorno.ACCT.Substring(4, 1)) = 1 Then
-                            AddListaMsg("" & mFormatoMensagemRetorno.ACCT.Substring(0, 4) & " - RETORNO DE COMUNICAÇÃO!", 0, tIP)
+                            AddListaMsg("" & mFormatoMensagemRetorno.ACCT.Substring(0, 4) & " - RETORNO DE COMUNICAÇÃO!", enTiposMsg.TCP, tIP)
                         Else
-                            AddListaMsg("" & tId & " - RETORNO DE COMUNICAÇÃO!", 0, tIP)
+                            AddListaMsg("" & tId & " - RETORNO DE COMUNICAÇÃO!", enTiposMsg.TCP, tIP)
                         End If
                         remove_error(tIP, "com")
 
@@ -578,7 +578,7 @@ Module modMain
 
                     'Aqui é uma mensagem 
                     GravaLog("IP: " & tIP & " - " & tMensagem(i))
-                    AddListaMsg(tMensagem(i), 0, tIP)
+                    AddListaMsg(tMensagem(i), enTiposMsg.TCP, tIP)
 
                 ElseIf tId <> "0000" Then
 
@@ -593,13 +593,13 @@ Module modMain
                             GravaLog("IP: " & tIP & " - " & tMensagem(i))
 
                             If mfrmMain.chkAlive.Checked Then
-                                AddListaMsg(tMensagem(i), 0, tIP)
+                                AddListaMsg(tMensagem(i), enTiposMsg.TCP, tIP)
                             End If
 
                             'Verificando se é um Retorno de Linha Telefônica...
                             If erros.ContainsKey(tIP & "tel") Then
                                 GravaLog("IP: " & tIP & " - " & tMensagem(i) & " - RETORNO DA LINHA TELEFÔNICA!")
-                                AddListaMsg(tMensagem(i) & " - RETORNO DA LINHA TELEFÔNICA!", 0, tIP)
+                                AddListaMsg(tMensagem(i) & " - RETORNO DA LINHA TELEFÔNICA!", enTiposMsg.TCP, tIP)
                                 remove_error(tIP, "tel")
                                 If mfrmMain.ChkMsgRetLinha.Checked Then
                                     If GetModoVias() <> enVias.DesabilitarSaidaSerial Then
@@ -612,7 +612,7 @@ Module modMain
                             tItem.Lineon = True
 
                             GravaLog("IP: " & tIP & " - " & tMensagem(i) & " - RETORNO DA LINHA TELEFÔNICA!")
-                            AddListaMsg(tMensagem(i) & " - RETORNO DA LINHA TELEFÔNICA!", 0, tIP)
+                            AddListaMsg(tMensagem(i) & " - RETORNO DA LINHA TELEFÔNICA!", enTiposMsg.TCP, tIP)
                             remove_error(tIP, "tel")
                             If mfrmMain.ChkMsgRetLinha.Checked Then
                                 If GetModoVias() <> enVias.DesabilitarSaidaSerial Then
@@ -632,7 +632,7 @@ Module modMain
                                 tItem.Lineon = False
 
                                 GravaLog("IP: " & tIP & " - " & tMensagem(i) & " - FALTA DE LINHA TELEFÔNICA!")
-                                AddListaMsg(tMensagem(i) & "  - FALTA DE LINHA TELEFÔNICA!", 0, tIP)
+                                AddListaMsg(tMensagem(i) & "  - FALTA DE LINHA TELEFÔNICA!", enTiposMsg.TCP, tIP)
                                 insert_error(tIP, "tel")
                                 If mfrmMain.ChkMsgFaltaLinha.Checked Then
                                     If GetModoVias() <> enVias.DesabilitarSaidaSerial Then
@@ -645,7 +645,7 @@ Module modMain
                                 GravaLog("IP: " & tIP & " - " & tMensagem(i))
 
                                 If mfrmMain.chkAlive.Checked Then
-                                    AddListaMsg(tMensagem(i), 0, tIP)
+                                    AddListaMsg(tMensagem(i), enTiposMsg.TCP, tIP)
                                 End If
 
                             End If
@@ -654,7 +654,7 @@ Module modMain
 
                 Else
                     If mfrmMain.chkAlive.Checked Then
-                        AddListaMsg(tMensagem(i), 0, tIP)
+                        AddListaMsg(tMensagem(i), enTiposMsg.TCP, tIP)
                     End If
                     GravaLog("IP: " & tIP & " - " & tMensagem(i))
 
@@ -681,7 +681,7 @@ Module modMain
                 tItemCnx = CType(tVivos(Key), strcItemCnx)
                 tIP = tItemCnx.IP
                 GravaLog("IP: " & tIP & " - " & tMensagem(i))
-                AddListaMsg(tMensagem(i), 0, tIP)
+                AddListaMsg(tMensagem(i), enTiposMsg.TCP, tIP)
                 If GetModoVias() <> enVias.DesabilitarSaidaSerial Then
                     If mSerial.IsOpen Then
                         EscrevePortaCom(tMensagem(i))
@@ -708,7 +708,7 @@ Module modMain
                     j = 1
                     For y As Integer = 0 To Mensagens(i).Length - 1
                         If Mensagens(i).Substring(y, 1) < "0" Or Mensagens(i).Substring(y, 1) > "z" Then
-                            If Mensagens(i).Substring(y, 1) = Chr(13) Then
+                            If Mensagens(i).Substring(y, 1) = vbCr Then
                                 If j >= 15 And y >= 16 Then
                                     ReDim Preserve tMensagem(k)
                                     tMensagem(k) = Mensagens(i).Substring(y - 16, 16)
@@ -739,7 +739,7 @@ Module modMain
             Return tMensagem
 
         Catch Erro
-            MsgBox("Erro Posição 3" & vbNewLine & Erro.Message, 48)
+            MsgBox("Erro Posição 3" & vbNewLine & Erro.Message, MsgBoxStyle.Exclamation)
         End Try
 
     End Function
@@ -752,7 +752,7 @@ Module modMain
         Dim Erro As Exception
 
         Try
-            Retorno = Chr(10)
+            Retorno = vbLf
             Retorno = Retorno & mfrmMain.upReceiver.Text & mfrmMain.upLineCard.Text & Space(1)
 
             Retorno = Retorno & Msg.ID & Space(1)
@@ -777,12 +777,12 @@ Module modMain
                 tTipo = "C"
             End If
 
-            Retorno = Retorno & tTipo & Msg.ZoneUser & Space(1) & Chr(13)
+            Retorno = Retorno & tTipo & Msg.ZoneUser & Space(1) & vbCr
 
             Return Retorno
 
         Catch Erro
-            MsgBox("Erro Posição 4" & vbNewLine & Erro.Message, 48)
+            MsgBox("Erro Posição 4" & vbNewLine & Erro.Message, MsgBoxStyle.Exclamation)
         End Try
     End Function
 
@@ -830,7 +830,7 @@ Module modMain
 
 
         Catch Erro
-            MsgBox("Erro Posição 5" & vbNewLine & Erro.Message, 48)
+            MsgBox("Erro Posição 5" & vbNewLine & Erro.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -902,7 +902,7 @@ Module modMain
             End If
 
         Catch Erro
-            MsgBox("Erro Posição 6" & vbNewLine & Erro.Message, 48)
+            MsgBox("Erro Posição 6" & vbNewLine & Erro.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
     Private Function MontaItemConectado(ByVal Key As Long, ByVal IP As String) As strcItemLista
@@ -958,7 +958,7 @@ Module modMain
                 mServer.Close(tKey)
 
                 tMensagem = tId & " - PERDA DE COMUNICAÇÃO!"
-                AddListaMsg(tMensagem, 0, CType(tVivos(tKey), strcItemConexoes).IP)
+                AddListaMsg(tMensagem, enTiposMsg.TCP, CType(tVivos(tKey), strcItemConexoes).IP)
 
                 'Resfreshando Gateway...
                 mSerial.Close()
@@ -1207,7 +1207,7 @@ Module modMain
 
 
         Catch Erro
-            MsgBox("Erro Posição 7" & vbNewLine & Erro.Message, 48)
+            MsgBox("Erro Posição 7" & vbNewLine & Erro.Message, MsgBoxStyle.Exclamation)
         End Try
 
         LockListaConectados.ReleaseMutex()
@@ -1243,7 +1243,7 @@ Module modMain
             tMensagem = tMensagem & mFormatoMensagemFalha.MessageType & Space(1)
             tMensagem = tMensagem & mFormatoMensagemFalha.EventQualifier & mFormatoMensagemFalha.EventCode & Space(1)
             tMensagem = tMensagem & mFormatoMensagemFalha.Group & Space(1)
-            tMensagem = tMensagem & mFormatoMensagemFalha.Origem & mFormatoMensagemFalha.Zone & Space(1) & Chr(13)
+            tMensagem = tMensagem & mFormatoMensagemFalha.Origem & mFormatoMensagemFalha.Zone & Space(1) & vbCr
 
         Else
 
@@ -1271,7 +1271,7 @@ Module modMain
             tMensagem = tMensagem & mFormatoMensagemRetorno.MessageType & Space(1)
             tMensagem = tMensagem & mFormatoMensagemRetorno.EventQualifier & mFormatoMensagemRetorno.EventCode & Space(1)
             tMensagem = tMensagem & mFormatoMensagemRetorno.Group & Space(1)
-            tMensagem = tMensagem & mFormatoMensagemRetorno.Origem & mFormatoMensagemRetorno.Zone & Space(1) & Chr(13)
+            tMensagem = tMensagem & mFormatoMensagemRetorno.Origem & mFormatoMensagemRetorno.Zone & Space(1) & vbCr
 
         Else
 
@@ -1298,7 +1298,7 @@ Module modMain
             tMensagem = tMensagem & mFormatoMensagemFalta.MessageType & Space(1)
             tMensagem = tMensagem & mFormatoMensagemFalta.EventQualifier & mFormatoMensagemFalta.EventCode & Space(1)
             tMensagem = tMensagem & mFormatoMensagemFalta.Group & Space(1)
-            tMensagem = tMensagem & mFormatoMensagemFalta.Origem & mFormatoMensagemFalta.Zone & Space(1) & Chr(13)
+            tMensagem = tMensagem & mFormatoMensagemFalta.Origem & mFormatoMensagemFalta.Zone & Space(1) & vbCr
 
         Else
 
@@ -1324,7 +1324,7 @@ Module modMain
             tMensagem = tMensagem & mFormatoMensagemRetLinha.MessageType & Space(1)
             tMensagem = tMensagem & mFormatoMensagemRetLinha.EventQualifier & mFormatoMensagemRetLinha.EventCode & Space(1)
             tMensagem = tMensagem & mFormatoMensagemRetLinha.Group & Space(1)
-            tMensagem = tMensagem & mFormatoMensagemRetLinha.Origem & mFormatoMensagemRetLinha.Zone & Space(1) & Chr(13)
+            tMensagem = tMensagem & mFormatoMensagemRetLinha.Origem & mFormatoMensagemRetLinha.Zone & Space(1) & vbCr
 
         Else
 
@@ -1375,11 +1375,11 @@ Module modMain
                 vLogFile.Close()
 
             Catch Erro
-                MsgBox("Erro Posição 8" & vbNewLine & Erro.Message, 48)
+                MsgBox("Erro Posição 8" & vbNewLine & Erro.Message, MsgBoxStyle.Exclamation)
             End Try
 
         Catch Erro1
-            MsgBox("Erro Posição 9" & vbNewLine & Erro1.Message, 48)
+            MsgBox("Erro Posição 9" & vbNewLine & Erro1.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -1422,13 +1422,13 @@ Module modMain
         merros.WaitOne()
         If erros.Count = 0 Then
             erros.Add(ErrorIP & ErrorType, 0)
-            mfrmMain.UltraStatusBar1.Panels(6).Appearance.ForeColor = Color.Red
-            mfrmMain.UltraStatusBar1.Panels(6).Appearance.Image = mfrmMain.ImageList1.Images(1)
-            mfrmMain.UltraStatusBar1.Panels(6).Text = "  " & erros.Count & "  Erro!"
+            mfrmMain.UltraStatusBar1.Panels("Erros").Appearance.ForeColor = Color.Red
+            mfrmMain.UltraStatusBar1.Panels("Erros").Appearance.Image = mfrmMain.ImageList1.Images(1)
+            mfrmMain.UltraStatusBar1.Panels("Erros").Text = "  " & erros.Count & "  Erro!"
         Else
             If Not erros.ContainsKey(ErrorIP & ErrorType) Then
                 erros.Add(ErrorIP & ErrorType, 0)
-                mfrmMain.UltraStatusBar1.Panels(6).Text = "  " & erros.Count & "  Erros!"
+                mfrmMain.UltraStatusBar1.Panels("Erros").Text = "  " & erros.Count & "  Erros!"
             End If
         End If
         merros.ReleaseMutex()
@@ -1438,13 +1438,13 @@ Module modMain
         merros.WaitOne()
         erros.Remove(ErrorIP & ErrorType)
         If erros.Count = 0 Then
-            mfrmMain.UltraStatusBar1.Panels(6).Appearance.ForeColor = Color.Black
-            mfrmMain.UltraStatusBar1.Panels(6).Appearance.Image = mfrmMain.ImageList1.Images(0)
-            mfrmMain.UltraStatusBar1.Panels(6).Text = "Status: OK!"
+            mfrmMain.UltraStatusBar1.Panels("Erros").Appearance.ForeColor = Color.Black
+            mfrmMain.UltraStatusBar1.Panels("Erros").Appearance.Image = mfrmMain.ImageList1.Images(0)
+            mfrmMain.UltraStatusBar1.Panels("Erros").Text = "Status: OK!"
         ElseIf erros.Count = 1 Then
-            mfrmMain.UltraStatusBar1.Panels(6).Text = "  " & erros.Count & "  Erro!"
+            mfrmMain.UltraStatusBar1.Panels("Erros").Text = "  " & erros.Count & "  Erro!"
         Else
-            mfrmMain.UltraStatusBar1.Panels(6).Text = "  " & erros.Count & "  Erros!"
+            mfrmMain.UltraStatusBar1.Panels("Erros").Text = "  " & erros.Count & "  Erros!"
         End If
         merros.ReleaseMutex()
     End Sub
