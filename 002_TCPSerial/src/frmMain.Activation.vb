@@ -481,13 +481,13 @@ Partial Public Class frmMain
             ' Server mode, index 1, shows the protocol tab, broadcast and the disconnected list.
             ' The connected list shrinks to make room for them. In client mode the same list is
             ' labelled Log and grows to full height.
-            UltraTabControl1.Tabs("Protocolo").Visible = (CType(opModo.CheckedIndex, Integer) = 1)
-            chkBroadcast.Visible = (CType(opModo.CheckedIndex, Integer) = 1)
+            UltraTabControl1.Tabs("Protocolo").Visible = (opModo.CheckedIndex = 1)
+            chkBroadcast.Visible = (opModo.CheckedIndex = 1)
 
-            lblDesconectados.Visible = (CType(opModo.CheckedIndex, Integer) = 1)
-            lstDesconectados.Visible = (CType(opModo.CheckedIndex, Integer) = 1)
+            lblDesconectados.Visible = (opModo.CheckedIndex = 1)
+            lstDesconectados.Visible = (opModo.CheckedIndex = 1)
 
-            If CType(opModo.CheckedIndex, Integer) = 1 Then
+            If opModo.CheckedIndex = 1 Then
 
                 lblConectados.Text = "Conectados:"
                 lstConexoes.Height = 93

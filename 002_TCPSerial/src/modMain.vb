@@ -560,9 +560,9 @@ Module modMain
 
                     If tId <> "0000" Then
                         If CDbl(mFormatoMensagemRetorno.ACCT.Substring(4, 1)) = 1 Then
-                            AddListaMsg("" & mFormatoMensagemRetorno.ACCT.Substring(0, 4) & " - RETORNO DE COMUNICAÇÃO!", enTiposMsg.TCP, tIP)
+                            AddListaMsg(mFormatoMensagemRetorno.ACCT.Substring(0, 4) & " - RETORNO DE COMUNICAÇÃO!", enTiposMsg.TCP, tIP)
                         Else
-                            AddListaMsg("" & tId & " - RETORNO DE COMUNICAÇÃO!", enTiposMsg.TCP, tIP)
+                            AddListaMsg(tId & " - RETORNO DE COMUNICAÇÃO!", enTiposMsg.TCP, tIP)
                         End If
                         remove_error(tIP, "com")
 
@@ -815,10 +815,8 @@ Module modMain
             Else
                 Dim j As Integer
                 For j = 0 To mfrmMain.lstConexoes.Items.Count - 1
-                    Dim k As Long
-                    k = CType(Key, Long)
                     x = CType(mfrmMain.lstConexoes.Items(j), strcItemCnx)
-                    If k = x.Key Then
+                    If Key = x.Key Then
                         i = j
                         Exit For
                     End If
@@ -1026,7 +1024,7 @@ Module modMain
         Item.DataConexao = Now
         Item.Lineon = True
         Item.Retorno = True
-        mListaVivos.Add(CType(Key, Long), Item)
+        mListaVivos.Add(Key, Item)
         mfrmMain.lstConexoes.Items.Add(Item)
 
 
@@ -1059,14 +1057,14 @@ Module modMain
             ID = mFormatoMensagemRetorno.ACCT.Substring(0, 4)
         End If
 
-        tItem = CType(mListaVivos(CType(Key, Long)), strcItemConexoes)
+        tItem = CType(mListaVivos(Key), strcItemConexoes)
 
         mListaVivos.Remove(Key)
 
         tPosLC = -1
 
         For x = 0 To mfrmMain.lstConexoes.Items.Count - 1
-            If CType(Key, Long) = CType(mfrmMain.lstConexoes.Items(x), strcItemConexoes).Key Then
+            If Key = CType(mfrmMain.lstConexoes.Items(x), strcItemConexoes).Key Then
                 tPosLC = x
                 Exit For
             End If
@@ -1129,7 +1127,7 @@ Module modMain
         ' A connection whose row is gone, closed or replaced while its message was on the way, is
         ' not listed again.
         If tPosLC >= 0 Then
-            mListaVivos.Add(CType(Key, Long), tItem)
+            mListaVivos.Add(Key, tItem)
             mfrmMain.lstConexoes.Items.Insert(tPosLC, tItem)
         End If
 
