@@ -576,8 +576,7 @@ Partial Public Class frmMain
 
                     dlgMsg.Text = "Mensagem de Falha de Comunicação"
                     mFormatoMensagem = mFormatoMensagemFalha
-                    Dim rtFalha As DialogResult = dlgMsg.ShowDialog(Me)
-                    If rtFalha = Windows.Forms.DialogResult.OK Then
+                    If dlgMsg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                         mFormatoMensagemFalha = mFormatoMensagem
                     End If
 
@@ -585,8 +584,7 @@ Partial Public Class frmMain
 
                     dlgMsg.Text = "Mensagem de Retorno de Comunicação"
                     mFormatoMensagem = mFormatoMensagemRetorno
-                    Dim rtOK As DialogResult = dlgMsg.ShowDialog(Me)
-                    If rtOK = Windows.Forms.DialogResult.OK Then
+                    If dlgMsg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                         mFormatoMensagemRetorno = mFormatoMensagem
                     End If
 
@@ -596,8 +594,7 @@ Partial Public Class frmMain
                     dlgMsg.chkACCTFixo.Visible = False
                     dlgMsg.Text = "Mensagem de Falta de Linha"
                     mFormatoMensagem = mFormatoMensagemFalta
-                    Dim rtFalta As DialogResult = dlgMsg.ShowDialog(Me)
-                    If rtFalta = Windows.Forms.DialogResult.OK Then
+                    If dlgMsg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                         mFormatoMensagemFalta = mFormatoMensagem
                     End If
 
@@ -606,8 +603,7 @@ Partial Public Class frmMain
                     dlgMsg.chkACCTFixo.Visible = False
                     dlgMsg.Text = "Mensagem de Retorno de Linha"
                     mFormatoMensagem = mFormatoMensagemRetLinha
-                    Dim rtRetLinha As DialogResult = dlgMsg.ShowDialog(Me)
-                    If rtRetLinha = Windows.Forms.DialogResult.OK Then
+                    If dlgMsg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                         mFormatoMensagemRetLinha = mFormatoMensagem
                     End If
 

@@ -429,9 +429,7 @@ Module modMain
                 tStr = " -> [TCP] - IP: " & IP & " - "
         End Select
 
-        Dim x As String = Now.ToString("dd/MMM/yyyy HH:mm:ss") & tStr
-        x = x & " <" & Msg & ">"
-        tItem.Text = x
+        tItem.Text = Now.ToString("dd/MMM/yyyy HH:mm:ss") & tStr & " <" & Msg & ">"
         mfrmMain.lstMsg.Items.Insert(0, tItem)
         While mfrmMain.lstMsg.Items.Count > mfrmMain.MaxMsg.Value
             mfrmMain.lstMsg.Items.RemoveAt(mfrmMain.lstMsg.Items.Count - 1)
@@ -850,7 +848,7 @@ Module modMain
     Private Sub EscrevePortaCom(ByVal Dados As String)
         mMutex.WaitOne()
         Dim tBuffer() As Byte
-        Dim i, sent As Integer
+        Dim i As Integer
 
         Try
             ReDim tBuffer(Dados.Length - 1)
@@ -858,7 +856,7 @@ Module modMain
                 tBuffer(i) = Asc(Dados.Chars(i))
             Next i
 
-            sent = mSerial.Write(tBuffer, 0, Dados.Length)
+            mSerial.Write(tBuffer, 0, Dados.Length)
         Catch ex As Exception
             AddListaMsg("ERRO NA ESCRITA: " & ex.Message & " - " & Dados.Trim(ControlChars.Lf, ControlChars.Cr), enTiposMsg.COM, "")
         Finally
@@ -930,20 +928,16 @@ Module modMain
         'TIMER DE PERCA DE COMUNICAÇÃO
 
         Dim tDataAlive As System.TimeSpan
-        Dim tHora As Date
         Dim tVivos As Hashtable
         Dim tEnum As IDictionaryEnumerator
         Dim tKey As Long
         Dim tId As String
-        Dim tMensagem As String
-        Dim tMensagens As String()
 
         tVivos = CType(mListaVivos.Clone, Hashtable)
         tEnum = tVivos.GetEnumerator
         While tEnum.MoveNext
 
-            tHora = Now
-            tDataAlive = tHora.Subtract(CType(tEnum.Value, strcItemConexoes).DataAlive)
+            tDataAlive = Now.Subtract(CType(tEnum.Value, strcItemConexoes).DataAlive)
 
             If tDataAlive.TotalSeconds > CInt(mfrmMain.txtTimeOutFalha.Text) Then
                 tKey = CType(tEnum.Value, strcItemConexoes).Key
@@ -955,15 +949,13 @@ Module modMain
 
                 mServer.Close(tKey)
 
-                tMensagem = tId & " - PERDA DE COMUNICAÇÃO!"
-                AddListaMsg(tMensagem, enTiposMsg.TCP, CType(tVivos(tKey), strcItemConexoes).IP)
+                AddListaMsg(tId & " - PERDA DE COMUNICAÇÃO!", enTiposMsg.TCP, CType(tVivos(tKey), strcItemConexoes).IP)
 
                 'Resfreshando Gateway...
                 mSerial.Close()
                 mSerial.Open(True)
 
-                tMensagens = New String() {"IP: ", CType(tVivos(tKey), strcItemConexoes).IP, " - ", tId, " - PERDA DE COMUNICAÇÃO!"}
-                GravaLog(String.Concat(tMensagens))
+                GravaLog("IP: " & CType(tVivos(tKey), strcItemConexoes).IP & " - " & tId & " - PERDA DE COMUNICAÇÃO!")
 
                 insert_error(CType(tVivos(tKey), strcItemConexoes).IP, "com")
 
@@ -977,26 +969,19 @@ Module modMain
     End Sub
 
     Public Sub EnviarMsgFalhaComunicacao(ByVal ID As String)
-        Dim tResult As String = MontaMsgFalha(ID)
-        EscrevePortaCom(tResult)
+        EscrevePortaCom(MontaMsgFalha(ID))
     End Sub
 
     Public Sub EnviarMsgRetornoComunicacao(ByVal ID As String)
-        Dim tResult As String = MontaMsgRetorno(ID)
-
-        EscrevePortaCom(tResult)
+        EscrevePortaCom(MontaMsgRetorno(ID))
     End Sub
 
     Public Sub EnviarMsgFaltaLinhaTel(ByVal ID As String)
-        Dim tResult As String = MontaMsgFalta(ID)
-
-        EscrevePortaCom(tResult)
+        EscrevePortaCom(MontaMsgFalta(ID))
     End Sub
 
     Public Sub EnviarMsgRetLinhaTel(ByVal ID As String)
-        Dim tResult As String = MontaMsgRetlinha(ID)
-
-        EscrevePortaCom(tResult)
+        EscrevePortaCom(MontaMsgRetlinha(ID))
     End Sub
 
 #End Region

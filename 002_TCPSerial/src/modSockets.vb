@@ -735,7 +735,6 @@ Module modSockets
 
             Dim Clientes As Hashtable = CType(mClients.Clone, Hashtable)
             Dim Enumerador As IDictionaryEnumerator = Clientes.GetEnumerator
-            Dim Key As Long
 
             'Varrendo a tabela para enviar a mensagem a todos os clientes conectados.
             While Enumerador.MoveNext
