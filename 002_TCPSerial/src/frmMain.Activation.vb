@@ -117,7 +117,7 @@ Partial Public Class frmMain
         End Try
     End Function
 
-    Private Sub UltraButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UltraButton1.Click
+    Private Sub btnAtivar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAtivar.Click
         DoAtivar()
 
     End Sub
@@ -138,15 +138,15 @@ Partial Public Class frmMain
                 lstDesconectados.Items.Clear()
                 InicializaTimers()
 
-                UltraButton1.Text = "Desativar"
-                UltraButton1.ForeColor = Color.IndianRed
+                btnAtivar.Text = "Desativar"
+                btnAtivar.ForeColor = Color.IndianRed
                 retErro = Me.AbreSerial()
             Else
                 UltraStatusBar1.Panels("StatusTCP").Text = "TCP: Parado"
                 ' Garante que as portas foram fechadas
                 FinalizaTimers()
-                UltraButton1.Text = "Ativar"
-                UltraButton1.ForeColor = Color.DarkGreen
+                btnAtivar.Text = "Ativar"
+                btnAtivar.ForeColor = Color.DarkGreen
                 mSerial.Close()
 
                 ' Deactivating clears the error list and resets status panel 6 to the OK text and
@@ -204,8 +204,8 @@ Partial Public Class frmMain
         mAtivado = False
         FinalizaTimers()
         mSerial.Close()
-        UltraButton1.Text = "Ativar"
-        UltraButton1.ForeColor = Color.DarkGreen
+        btnAtivar.Text = "Ativar"
+        btnAtivar.ForeColor = Color.DarkGreen
     End Sub
 
     Private Sub setStatus()
@@ -264,7 +264,7 @@ Partial Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ShowFormHeader()
 
-        UltraButton1.ForeColor = Color.DarkGreen
+        btnAtivar.ForeColor = Color.DarkGreen
 
         LoadListConfig("")
     End Sub
@@ -272,11 +272,11 @@ Partial Public Class frmMain
     Private Function AbreSocket() As Boolean
 
         Dim retErro As Boolean = False
-        Dim mIPRemoto As String = txtIpRemoto.Text
+        Dim IPRemoto As String = txtIpRemoto.Text
         ' A port that is not a number is reported and fails the start, so DoAtivar rolls the
         ' activation back.
-        Dim mPortaRemota As Integer
-        If Not Integer.TryParse(txtPortaRemota.Text, mPortaRemota) Then
+        Dim PortaRemota As Integer
+        If Not Integer.TryParse(txtPortaRemota.Text, PortaRemota) Then
             ShowValorInvalido()
             Return True
         End If
@@ -285,15 +285,15 @@ Partial Public Class frmMain
             Case 0
                 ' Conecta com o servidor
                 mClient.PermitirReconexao()
-                mClient.Start(mIPRemoto, mPortaRemota)
+                mClient.Start(IPRemoto, PortaRemota)
 
             Case 1
                 ' Habilita Listener a portas
 
                 If chkLocalHost.Checked Then
-                    mServer.Start(mPortaRemota)
+                    mServer.Start(PortaRemota)
                 Else
-                    mServer.Start(mIPRemoto, mPortaRemota)
+                    mServer.Start(IPRemoto, PortaRemota)
                 End If
 
         End Select

@@ -135,7 +135,7 @@ Partial Public Class frmMain
         Me.UltraTabControl1 = New Infragistics.Win.UltraWinTabControl.UltraTabControl
         Me.UltraTabSharedControlsPage1 = New Infragistics.Win.UltraWinTabControl.UltraTabSharedControlsPage
         Me.lstMsg = New System.Windows.Forms.ListBox
-        Me.UltraButton1 = New Infragistics.Win.Misc.UltraButton
+        Me.btnAtivar = New Infragistics.Win.Misc.UltraButton
         Me.cboConfigs = New Infragistics.Win.UltraWinEditors.UltraComboEditor
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
         Me.btnEliminar = New Infragistics.Win.Misc.UltraButton
@@ -985,14 +985,14 @@ Partial Public Class frmMain
         Me.lstMsg.Size = New System.Drawing.Size(688, 93)
         Me.lstMsg.TabIndex = 4
         '
-        'UltraButton1
+        'btnAtivar
         '
-        Me.UltraButton1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.UltraButton1.Location = New System.Drawing.Point(8, 16)
-        Me.UltraButton1.Name = "UltraButton1"
-        Me.UltraButton1.Size = New System.Drawing.Size(72, 40)
-        Me.UltraButton1.TabIndex = 5
-        Me.UltraButton1.Text = "Ativar"
+        Me.btnAtivar.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnAtivar.Location = New System.Drawing.Point(8, 16)
+        Me.btnAtivar.Name = "btnAtivar"
+        Me.btnAtivar.Size = New System.Drawing.Size(72, 40)
+        Me.btnAtivar.TabIndex = 5
+        Me.btnAtivar.Text = "Ativar"
         '
         'cboConfigs
         '
@@ -1183,7 +1183,7 @@ Partial Public Class frmMain
         Me.Controls.Add(Me.btnClear)
         Me.Controls.Add(Me.UltraStatusBar1)
         Me.Controls.Add(Me.GroupBox1)
-        Me.Controls.Add(Me.UltraButton1)
+        Me.Controls.Add(Me.btnAtivar)
         Me.Controls.Add(Me.lstMsg)
         Me.Controls.Add(Me.UltraTabControl1)
         Me.Controls.Add(Me.lblQtdDesconectados)

@@ -156,7 +156,7 @@ Partial Public Class frmMain
     Friend WithEvents cboParity1 As Infragistics.Win.UltraWinEditors.UltraComboEditor
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label5 As System.Windows.Forms.Label
-    Friend WithEvents UltraButton1 As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnAtivar As Infragistics.Win.Misc.UltraButton
     Friend WithEvents cboData1 As Infragistics.Win.UltraWinEditors.UltraComboEditor
     Friend WithEvents cboStop1 As Infragistics.Win.UltraWinEditors.UltraComboEditor
     Friend WithEvents cboFlow1 As Infragistics.Win.UltraWinEditors.UltraComboEditor

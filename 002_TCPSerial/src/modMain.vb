@@ -503,7 +503,6 @@ Module modMain
         Dim tId As String
         Dim tVivos As Hashtable
         Dim tItemCnx As strcItemCnx
-        Dim tMsgOria As String
         Dim tItemCon As strcItemConexoes
 
 
@@ -670,8 +669,7 @@ Module modMain
 
                 If GetModoVias() <> enVias.DesabilitarSaidaSerial Then
                     If Not tMsgFRX.IsAlive Then
-                        tMsgOria = MontaMsgProcolocadaTX(tMsgFRX)
-                        EscrevePortaCom(tMsgOria)
+                        EscrevePortaCom(MontaMsgProtocoladaTX(tMsgFRX))
                     End If
                 End If
             Else
@@ -742,7 +740,7 @@ Module modMain
 
     End Function
 
-    Private Function MontaMsgProcolocadaTX(ByVal Msg As strcMsgProtocolada) As String
+    Private Function MontaMsgProtocoladaTX(ByVal Msg As strcMsgProtocolada) As String
         Dim Retorno As String
         Dim tTipo As String
         Dim tQualifyer As String
@@ -914,7 +912,7 @@ Module modMain
     End Sub
 
     Private mInicio As Date
-    Private Sub mTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles mTimerTimeElapsed.Elapsed
+    Private Sub mTimerTimeElapsed_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles mTimerTimeElapsed.Elapsed
         Dim tTime As System.TimeSpan
         Dim t As System.TimeSpan
 
@@ -1032,7 +1030,7 @@ Module modMain
         Dim tFalhas As Integer
         Dim x, y As Integer
 
-        Dim have_id As Long
+        Dim tKeyID As Long
 
 
         LockListaConectados.WaitOne()
@@ -1063,13 +1061,13 @@ Module modMain
             tFalhas = 0
 
             If mListaKeyIDVivos.ContainsKey(ID) Then
-                have_id = CLng(mListaKeyIDVivos.Item(ID))
-                tItemC = CType(mListaVivos(have_id), strcItemConexoes)
+                tKeyID = CLng(mListaKeyIDVivos.Item(ID))
+                tItemC = CType(mListaVivos(tKeyID), strcItemConexoes)
                 tFalhas = tItemC.Falhas
                 mListaKeyIDVivos.Remove(ID)
-                mListaVivos.Remove(have_id)
+                mListaVivos.Remove(tKeyID)
                 ' The connection whose entry this one takes is closed, so it cannot go on unlisted.
-                mServer.Close(have_id)
+                mServer.Close(tKeyID)
                 Dim tPosLCV As Integer = -1
                 For y = 0 To mfrmMain.lstConexoes.Items.Count - 1
                     If ID = CType(mfrmMain.lstConexoes.Items(y), strcItemConexoes).ID Then

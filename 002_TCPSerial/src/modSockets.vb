@@ -294,7 +294,7 @@ Module modSockets
             ' A segment with an exception or with zero bytes is treated as the end of the
             ' connection, and the socket is closed.
             If e.Exception Is Nothing AndAlso e.Segment.Count > 0 Then
-                Dim BytesRecebidos() As String
+                Dim Mensagens() As String
                 Dim Sobra() As Byte
 
                 Try
@@ -302,7 +302,7 @@ Module modSockets
                     If mSobra Is Nothing OrElse mSobra.Length = 0 Then
                         ' With no leftover, the segment buffer is parsed directly. Only its first
                         ' Count bytes are used.
-                        BytesRecebidos = FromSerial(e.Segment.Buffer, e.Segment.Count, Sobra)
+                        Mensagens = FromSerial(e.Segment.Buffer, e.Segment.Count, Sobra)
                     Else
                         Dim TamSobra = mSobra.Length
                         ' The upper bound is TamSobra + Count - 1, so the new length is the old
@@ -311,7 +311,7 @@ Module modSockets
                         ReDim Preserve mSobra(TamSobra + e.Segment.Count - 1)
                         Array.Copy(e.Segment.Buffer, 0, mSobra, TamSobra, e.Segment.Count)
                         ' The combined leftover-plus-segment buffer is parsed as one block.
-                        BytesRecebidos = FromSerial(mSobra, mSobra.Length, Sobra)
+                        Mensagens = FromSerial(mSobra, mSobra.Length, Sobra)
                     End If
 
                     ' A private copy of the bytes handed back is kept for the next segment.
@@ -325,7 +325,7 @@ Module modSockets
 
                     ' Raised on every non-empty segment, with the strings FromSerial produced for
                     ' it.
-                    RaiseEvent MessageReceived(BytesRecebidos, Me.mKey)
+                    RaiseEvent MessageReceived(Mensagens, Me.mKey)
 
                 Catch ex As Exception
                     ' Any failure while assembling or raising the message closes the connection.

@@ -14,8 +14,8 @@ Public Class BridgeTests
                  f.opModo.CheckedIndex = 0
                  f.txtPortaRemota.Text = "abc"
              End Sub)
-        Assert.AreEqual({"Aviso"}, MessagesDuring(Sub() f.UltraButton1.PerformClick()))
-        Assert.AreEqual("Ativar", OnUi(Function() f.UltraButton1.Text))
+        Assert.AreEqual({"Aviso"}, MessagesDuring(Sub() f.btnAtivar.PerformClick()))
+        Assert.AreEqual("Ativar", OnUi(Function() f.btnAtivar.Text))
         Assert.IsFalse(mSerial.IsOpen)
         Assert.IsTrue(OnUi(Function() f.btnSalvar.Enabled))
 
@@ -38,7 +38,7 @@ Public Class BridgeTests
             Assert.IsTrue(server.Accept())
             WaitFor(Function() Status("StatusTCP") = "TCP: Conectado")
 
-            OnUi(Sub() f.UltraButton1.PerformClick())
+            OnUi(Sub() f.btnAtivar.PerformClick())
             Assert.IsNull(server.Receive())
             Assert.IsFalse(mSerial.IsOpen)
         End Using
@@ -63,7 +63,7 @@ Public Class BridgeTests
                 WaitFor(Function() Items(f.lstConexoes).Length = 1)
                 ' Deactivating with a client still connected closes it and shows no error box.
                 Captions.Clear()
-                OnUi(Sub() f.UltraButton1.PerformClick())
+                OnUi(Sub() f.btnAtivar.PerformClick())
                 Assert.IsNull(two.Receive())
                 Thread.Sleep(1000)
                 Assert.IsEmpty(Captions)

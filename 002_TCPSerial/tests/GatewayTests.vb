@@ -29,7 +29,7 @@ Public MustInherit Class GatewayTests
 
     <TearDown>
     Public Sub Deactivate()
-        If OnUi(Function() f.UltraButton1.Text) = "Desativar" Then OnUi(Sub() f.UltraButton1.PerformClick())
+        If OnUi(Function() f.btnAtivar.Text) = "Desativar" Then OnUi(Sub() f.btnAtivar.PerformClick())
     End Sub
 
     Protected Sub Activate(ByVal mode As Integer, ByVal protocol As Integer, ByVal port As Integer)
@@ -40,9 +40,9 @@ Public MustInherit Class GatewayTests
                  f.txtPortaRemota.Text = port.ToString()
                  f.chkLocalHost.Checked = False
                  f.txtWait.Text = "0"
-                 f.UltraButton1.PerformClick()
+                 f.btnAtivar.PerformClick()
              End Sub)
-        Assert.AreEqual("Desativar", OnUi(Function() f.UltraButton1.Text))
+        Assert.AreEqual("Desativar", OnUi(Function() f.btnAtivar.Text))
     End Sub
 
     Protected Function Status(ByVal key As String) As String
