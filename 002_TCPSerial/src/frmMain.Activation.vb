@@ -149,8 +149,8 @@ Partial Public Class frmMain
                 btnAtivar.ForeColor = Color.DarkGreen
                 mSerial.Close()
 
-                ' Deactivating clears the error list and resets status panel 6 to the OK text and
-                ' first image.
+                ' Deactivating clears the error list and resets the Erros status panel to the OK text
+                ' and first image.
                 erros.Clear()
                 UltraStatusBar1.Panels("Erros").Appearance.ForeColor = Color.Black
                 UltraStatusBar1.Panels("Erros").Appearance.Image = ImageList1.Images(0)
